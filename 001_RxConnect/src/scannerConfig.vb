@@ -23,6 +23,10 @@ Public Class ScannerConfig
     ''' </summary>
     Public camResolution As String
     ''' <summary>
+    ''' Rotation of camera, as the index of 0, 90, 180 or 270 degrees
+    ''' </summary>
+    Public camRotation As Integer = 0
+    ''' <summary>
     ''' Prompt to for scanner on RealxImage
     ''' </summary>
     Public promptEveryScan As Boolean = False

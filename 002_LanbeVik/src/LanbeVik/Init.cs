@@ -110,7 +110,7 @@ namespace LanbeVik
             }
         }
 
-        private static void log(string message)
+        internal static void log(string message)
         {
             string fname = appPath + "\\lanbevik.log";
             string log_entry = DateTime.Now.ToString() + " : " + message + Environment.NewLine;
