@@ -19,6 +19,8 @@ public class ScanRequestTests
 
     static ScanRequestTests()
     {
+        // The shared folder, as lanbevik's start (Init.Main) leaves it before it listens.
+        Directory.CreateDirectory(Run.AppPath);
         new SocketListener().Init(IPAddress.Loopback, Port, false);
     }
 

@@ -23,6 +23,8 @@ public class UpdaterTests : IDisposable
         Directory.CreateDirectory(programFolder);
         File.Copy(Path.Combine(Run.Repo, "stubs", "7z.exe"), Path.Combine(programFolder, "7z.exe"));
         Directory.CreateDirectory(Path.Combine(www, "RxConnect", "beta"));
+        // The shared folder, as lanbevik's start leaves it; the updater only writes into it.
+        Directory.CreateDirectory(Run.AppPath);
         File.Delete(log);
         server = Run.UpdateServer(www);
     }
