@@ -53,7 +53,6 @@ namespace LanbeVik
             header.size = image.Length;
             streamWrite(header.ToBytes());
             streamWrite(image);
-            header.size = 0;
         }
 
         public void scanCompleted(RXCONN_HDR header)
