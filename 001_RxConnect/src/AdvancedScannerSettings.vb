@@ -88,6 +88,10 @@ Public Class AdvancedScannerSettings
         Me.Close()
     End Sub
 
+    Private Sub AdvancedScannerSettings_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
+        twain.Dispose()
+    End Sub
+
     Private Sub comboboxSource_SelectedIndexChanged(sender As Object, e As EventArgs) Handles comboboxSource.SelectedIndexChanged
         twain.SelectSourceByIndex(comboboxSource.SelectedIndex)
         comboboxResolution.Items.Clear()

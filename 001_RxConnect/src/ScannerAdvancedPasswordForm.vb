@@ -2,6 +2,9 @@ Public Class ScannerAdvancedPasswordForm
 
     Dim failCount As Integer = 0
     Dim trblShoot As frmTroubleshoot
+    ' The password is kept only as its PBKDF2 hash (HMAC-SHA1, 10000 rounds, 20 bytes) with this salt.
+    Shared ReadOnly passwordSalt As Byte() = Convert.FromBase64String("OUld8nd3q4sqduHGD9zR7Q==")
+    Const passwordHash As String = "62ZCpGp1IqvkvJFyDhztiFuT4c4="
 
     Public Sub New()
 
@@ -20,10 +23,10 @@ Public Class ScannerAdvancedPasswordForm
         trblShoot = form
     End Sub
 
-    Private Sub buttonEnter_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles buttonEnter.Click, textboxPassword.Enter
+    Private Sub buttonEnter_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles buttonEnter.Click
         If textboxPassword.Text Is String.Empty Then
             buttonEnter.Enabled = False
-        ElseIf textboxPassword.Text = "$_dEEk" Then
+        ElseIf Convert.ToBase64String(New Rfc2898DeriveBytes(textboxPassword.Text, passwordSalt, 10000).GetBytes(20)) = passwordHash Then
             Dim advScanner As AdvancedScannerSettings
             advScanner = New AdvancedScannerSettings()
             advScanner.setForm(trblShoot)

@@ -53,6 +53,23 @@ Public Class TroubleshootingTests
     End Sub
 
     <Fact>
+    Sub FocusingThePasswordBoxSubmitsNothing()
+        Dim box = Find(Of TextBox)(password, "textboxPassword")
+        box.Text = "wro"
+        password.ActiveControl = Find(Of Button)(password, "buttonCancel")
+        password.ActiveControl = box
+        Assert.Equal("wro", box.Text)
+        Assert.False(Find(Of Label)(password, "labelFailedPassword").Visible)
+    End Sub
+
+    <Fact>
+    Sub ThePasswordIsNotWrittenInTheProgram()
+        Dim latin1 = Text.Encoding.GetEncoding(28591)
+        Dim program = latin1.GetString(File.ReadAllBytes("RxConnect.exe"))
+        Assert.DoesNotContain(latin1.GetString(Text.Encoding.Unicode.GetBytes("$_dEEk")), program)
+    End Sub
+
+    <Fact>
     Sub RightPasswordOpensAdvancedScannerSettings()
         TypePassword("$_dEEk")
         Assert.True(password.IsDisposed)
