@@ -38,7 +38,7 @@ static class Run
         }
     }
 
-    /// <summary>Serves folder on 127.0.0.1:443 and :80 until disposed (stubs/update-server).</summary>
+    /// <summary>Serves folder over HTTPS on 127.0.0.1:443 until disposed (stubs/update-server).</summary>
     public static IDisposable UpdateServer(string folder)
     {
         Process server = Start("python3", "\"" + Path.Combine(Repo, "stubs", "update-server", "update_server.py") + "\" \"" + folder + "\"");

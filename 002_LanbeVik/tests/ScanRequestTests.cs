@@ -4,6 +4,8 @@ using System.Drawing.Imaging;
 using System.IO;
 using System.Linq;
 using System.Net;
+using System.Threading;
+using System.Windows.Forms;
 using LanbeVik;
 using RxConnect;
 using Xunit;
@@ -50,6 +52,13 @@ public class ScanRequestTests
         return (output, images);
     }
 
+    /// <summary>Waits up to 5 s for the scan's window to close, which ends its thread.</summary>
+    static void AssertTheScanFormCloses()
+    {
+        for (int i = 0; i < 50 && Application.OpenForms.Count > 0; i++) Thread.Sleep(100);
+        Assert.Equal(0, Application.OpenForms.Count);
+    }
+
     [Fact]
     public void OneSheetIsSentAfterSackWithTheFinalHeader()
     {
@@ -83,6 +92,7 @@ public class ScanRequestTests
         var (output, images) = Request(11, false, true);
         Assert.Empty(images);
         Assert.Contains("completed=False aborttran=False emptyadf=True noscanners=False", output);
+        AssertTheScanFormCloses();
     }
 
     [Fact]
@@ -91,6 +101,7 @@ public class ScanRequestTests
         var (output, images) = Request(11, false, false);
         Assert.Empty(images);
         Assert.Contains("completed=False aborttran=False emptyadf=False noscanners=True", output);
+        AssertTheScanFormCloses();
     }
 
     [Fact]

@@ -50,7 +50,7 @@ namespace LanbeVik
                 try
                 {
                     System.Net.WebClient wc = new System.Net.WebClient();
-                    wc.DownloadFile("http://updates.contoso.example/RxConnect/rxconnect.crt", appPath + "\\rxconnect.crt");
+                    wc.DownloadFile("https://updates.contoso.example/RxConnect/rxconnect.crt", appPath + "\\rxconnect.crt");
                     log("Download of cert successful.");
                 }
                 catch (Exception e)

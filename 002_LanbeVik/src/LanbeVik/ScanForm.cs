@@ -77,6 +77,7 @@ namespace LanbeVik
             nullpid.StartInfo.Arguments = "/F /IM DSSCN.exe";
             nullpid.Start();
             nullpid.WaitForExit();
+            nullpid.Dispose();
         }
 
         private bool isWebcam(string scannerName)
@@ -109,6 +110,8 @@ namespace LanbeVik
                 SocketHandler.log("Source count is 0");
                 header.noscanners = true;
                 this.handler.scanCompleted(header);
+                scanSent = true;
+                HideOrCloseFormSafely(false, this);
             }
             else
             {
@@ -134,9 +137,11 @@ namespace LanbeVik
                             twain.SelectSourceByIndex(ix);
                         }
                     }
-                    else
+                    else if (!twain.SelectSource())
                     {
-                        twain.SelectSource();
+                        //scan canceled
+                        exitScanWithError();
+                        return;
                     }
                 }
                 else
@@ -228,7 +233,10 @@ namespace LanbeVik
                             {
                                 SocketHandler.log("ADF reports empty");
                                 header.emptyadf = true;
+                                twain.CloseSource();
                                 this.handler.scanCompleted(header);
+                                scanSent = true;
+                                HideOrCloseFormSafely(false, this);
                                 return;
                             }
                             else
@@ -459,6 +467,7 @@ namespace LanbeVik
 
             if (twain.HowManyImagesInBuffer == 2)
             {
+                scanout = System.IO.Path.GetTempFileName();
                 twain.SaveAsBMP(scanout, 1);
                 header.isduplex = true;
             }
@@ -477,6 +486,7 @@ namespace LanbeVik
             if (form.InvokeRequired)
             {
                 HideOrCloseFormSafelyCallBack d = new HideOrCloseFormSafelyCallBack(HideOrCloseFormSafely);
+                form.Invoke(d, new object[] { isHide, form });
             }
             else if (!isHide)
             {
