@@ -12,6 +12,7 @@ public class TrayIcon : System.Windows.Forms.Form
     private ContextMenu contextMenu;
     private System.Windows.Forms.MenuItem menuItem;
     private Thread showThread;
+    private ManualResetEvent iconCreated = new ManualResetEvent(false);
     private System.ComponentModel.IContainer components;
 
     public TrayIcon()
@@ -45,14 +46,23 @@ public class TrayIcon : System.Windows.Forms.Form
             notifyIcon.Text = "RxConnect Update Service";
             notifyIcon.Visible = true;
             notifyIcon.DoubleClick += new EventHandler(notifyIcon1_DoubleClick);
+            CreateHandle(); // so that alert can Invoke onto this thread, which owns the icon
+            iconCreated.Set();
             Application.Run();
         });
         showThread.SetApartmentState(ApartmentState.STA);
+        showThread.IsBackground = true;
         showThread.Start();
+        iconCreated.WaitOne();
     }
 
     public void alert(string message)
     {
+        if (InvokeRequired)
+        {
+            Invoke(new Action<string>(alert), message);
+            return;
+        }
         notifyIcon.BalloonTipText = message;
         notifyIcon.BalloonTipIcon = ToolTipIcon.Info;
         notifyIcon.BalloonTipTitle = "Notice";

@@ -84,6 +84,14 @@ public class UpdaterTests : IDisposable
     }
 
     [Fact]
+    public void ANonNumericBuildShowsTheUsageAndExits1()
+    {
+        var (exit, output) = Run.Program("mono", "rxconnectupdater.exe abc");
+        Assert.Equal(1, exit);
+        Assert.Contains("Usage:", output);
+    }
+
+    [Fact]
     public void ANewerBuildIsDownloadedUnpackedAndStarted()
     {
         Offer("RxConnect", 17000, true);
@@ -136,6 +144,18 @@ public class UpdaterTests : IDisposable
         Assert.Equal(0, ExitCode(updater));
         Assert.Contains("Error Downloading file from remote server", File.ReadAllText(log));
         Assert.False(File.Exists(Path.Combine(programFolder, "rxconnect.exe")));
+    }
+
+    [Fact]
+    public void AZipThatFailsToUnpackIsNotReportedComplete()
+    {
+        Offer("RxConnect", 17000, false);
+        File.WriteAllText(Path.Combine(www, "RxConnect", "rxconnect17000.zip"), "not a zip");
+        var updater = Updater("16000");
+        Answer("Yes");
+        Answer("OK");
+        Assert.Equal(0, ExitCode(updater));
+        Assert.DoesNotContain("Update Complete!", File.ReadAllText(log));
     }
 
     [Fact]

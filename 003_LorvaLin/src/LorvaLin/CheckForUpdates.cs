@@ -87,6 +87,7 @@ namespace LorvaLin
                         System.Diagnostics.Debug.WriteLine("Missing dependency: " + requirements[i]);
                         System.Environment.Exit(1);
                     }
+                    Client.Dispose();
 
                 }
             }
@@ -131,9 +132,9 @@ namespace LorvaLin
         static void getUpdatesFromRx30Server(ref config config)
         {
             // Delete the current verfile if it exsits.
-            if (File.Exists(config.verfile))
+            if (File.Exists(config.appPath + "\\" + config.verfile))
             {
-                File.Delete(config.verfile);
+                File.Delete(config.appPath + "\\" + config.verfile);
             }
 
             // Call putty
@@ -155,11 +156,11 @@ namespace LorvaLin
         static void installUpdatesFromRx30Server(ref config config)
         {
             // Delete the current zipfile if it exsits.
-            if (File.Exists(config.zipfile))
+            if (File.Exists(config.appPath + "\\" + config.zipfile))
             {
                 try
                 {
-                    File.Delete(config.zipfile);
+                    File.Delete(config.appPath + "\\" + config.zipfile);
                 }
                 catch (System.Exception e)
                 {
@@ -236,7 +237,16 @@ namespace LorvaLin
             File.Move(config.programFiles() + "\\RxConnect.exe", config.appPath + "\\RxConnect.backup.exe");
 
             log("Moving unzipped binary into place.");
-            File.Move(config.appPath + @"\RxConnect.exe", exePath);
+            try
+            {
+                File.Move(config.appPath + @"\RxConnect.exe", exePath);
+            }
+            catch
+            {
+                log("Restoring the backed up executable");
+                File.Move(config.appPath + "\\RxConnect.backup.exe", config.programFiles() + "\\RxConnect.exe");
+                throw;
+            }
             log(config.appPath + "\\RxConnect.exe moved to " + config.programFiles());
             
         }
@@ -319,7 +329,7 @@ namespace LorvaLin
             DIRECT
         }
         public RUN_TYPE mode;
-        public static string webhost = "http://updates.vendor.example/RxConnect/SubProcesses";
+        public static string webhost = "https://updates.vendor.example/RxConnect/SubProcesses";
         public static string verfile = "rxconnect.ver";
         public static string appPath = Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData) + "\\NORLAVEX\\RxConnect\\1.0.0.0";
         public static string zipexe = programFiles() + "\\7z.exe";

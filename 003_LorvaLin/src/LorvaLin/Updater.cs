@@ -90,6 +90,7 @@ namespace LorvaLin
 				System.Windows.Forms.MessageBox.Show("Error downloading version file: " + e.Message);
 				Environment.Exit(1);
 			}
+			client.Dispose();
 			config.newVersion = Int32.Parse(System.IO.File.ReadAllText(Config.appPath + "\\rxconnect.ver").Trim('\n'));
 			config.zipfile = ("rxconnect" + config.newVersion + ".zip");
 			if (config.newVersion > config.currentVersion || beta)
@@ -163,12 +164,18 @@ namespace LorvaLin
 				unzip.StartInfo.RedirectStandardError = true;
 				unzip.StartInfo.RedirectStandardOutput = true;
 				unzip.Start();
-				unzip.WaitForExit();
 				string output = unzip.StandardOutput.ReadToEnd();
 				string err = unzip.StandardError.ReadToEnd();
+				unzip.WaitForExit();
 				log("unzip complete.");
 				log("unzip stdout : " + output);
 				log("unzip errout : " + err);
+				if (unzip.ExitCode != 0)
+				{
+					MessageBox.Show("Failed to unzip the update: " + err);
+					log("Error unzipping the update, exit code " + unzip.ExitCode);
+					return;
+				}
 				log("Update Complete!");
 				HideOrCloseFormSafely(false, loadingForm);
 
@@ -258,7 +265,7 @@ namespace LorvaLin
 					}
 					else
 					{
-						config.currentVersion = Int32.Parse(args[i]);
+						if (!Int32.TryParse(args[i], out config.currentVersion)) usage(args);
 					}
 				}
 			}
