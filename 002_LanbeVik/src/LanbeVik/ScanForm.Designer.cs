@@ -51,7 +51,7 @@ namespace LanbeVik
             this.twain.RightToLeft = System.Windows.Forms.RightToLeft.No;
             this.twain.Size = new System.Drawing.Size(408, 235);
             this.twain.TabIndex = 0;
-            this.twain.OnTransferError += new Dynamsoft.DotNet.TWAIN.Delegate.OnTransferErrorHandler(this.dynamicDotNetTwain1_OnTransferError);
+            this.twain.OnTransferError += new Dynamsoft.DotNet.TWAIN.Delegate.OnTransferErrorHandler(this.twain_OnTransferError);
             // 
             // buttonSnap
             // 
@@ -141,7 +141,7 @@ namespace LanbeVik
             this.cbxResolution.Name = "cbxResolution";
             this.cbxResolution.Size = new System.Drawing.Size(91, 21);
             this.cbxResolution.TabIndex = 10;
-            this.cbxResolution.SelectedIndexChanged += new System.EventHandler(this.comboBox1_SelectedIndexChanged);
+            this.cbxResolution.SelectedIndexChanged += new System.EventHandler(this.cbxResolution_SelectedIndexChanged);
             // 
             // pictureBoxScanVideo
             // 

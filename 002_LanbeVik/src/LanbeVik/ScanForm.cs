@@ -66,18 +66,18 @@ namespace LanbeVik
 
         private void killDSSC()
         {
-            Process nullpid = new Process();
-            nullpid.StartInfo.CreateNoWindow = true;
-            nullpid.StartInfo.UseShellExecute = false;
-            nullpid.StartInfo.Verb = "runas";
-            nullpid.StartInfo.RedirectStandardError = true;
-            nullpid.StartInfo.RedirectStandardOutput = true;
+            Process taskkill = new Process();
+            taskkill.StartInfo.CreateNoWindow = true;
+            taskkill.StartInfo.UseShellExecute = false;
+            taskkill.StartInfo.Verb = "runas";
+            taskkill.StartInfo.RedirectStandardError = true;
+            taskkill.StartInfo.RedirectStandardOutput = true;
 
-            nullpid.StartInfo.FileName = "taskkill";
-            nullpid.StartInfo.Arguments = "/F /IM DSSCN.exe";
-            nullpid.Start();
-            nullpid.WaitForExit();
-            nullpid.Dispose();
+            taskkill.StartInfo.FileName = "taskkill";
+            taskkill.StartInfo.Arguments = "/F /IM DSSCN.exe";
+            taskkill.Start();
+            taskkill.WaitForExit();
+            taskkill.Dispose();
         }
 
         private bool isWebcam(string scannerName)
@@ -177,8 +177,6 @@ namespace LanbeVik
                     }
                     if (config.camResolution != null)
                     {
-                        string[] res = config.camResolution.Split(' ');
-
                         SocketHandler.log("Adding MediaTypes : " + config.camResolution);
                         if (mediaTypes != null)
                         {
@@ -354,7 +352,7 @@ namespace LanbeVik
             }
         }
 
-        private void dynamicDotNetTwain1_OnTransferError()
+        private void twain_OnTransferError()
         {
             MessageBox.Show("Code: " + twain.ErrorCode + " Message: " + twain.ErrorString);
             exitScanWithError();
@@ -501,7 +499,7 @@ namespace LanbeVik
             TopMost = true;
         }
 
-        private void comboBox1_SelectedIndexChanged(object sender, EventArgs e)
+        private void cbxResolution_SelectedIndexChanged(object sender, EventArgs e)
         {
             if (cbxResolution.Text != null)
             {
