@@ -30,7 +30,7 @@ public class TrayIcon : System.Windows.Forms.Form
             // Initialize menuItem
             menuItem.Index = 0;
             menuItem.Text = "E&xit";
-            menuItem.Click += new System.EventHandler(menuItem1_Click);
+            menuItem.Click += new System.EventHandler(menuItem_Click);
             ClientSize = new System.Drawing.Size(292, 266);
             this.Text = "Notify Icon Example";
             notifyIcon = new NotifyIcon(components);
@@ -45,7 +45,7 @@ public class TrayIcon : System.Windows.Forms.Form
             notifyIcon.ContextMenu = this.contextMenu;
             notifyIcon.Text = "RxConnect Update Service";
             notifyIcon.Visible = true;
-            notifyIcon.DoubleClick += new EventHandler(notifyIcon1_DoubleClick);
+            notifyIcon.DoubleClick += new EventHandler(notifyIcon_DoubleClick);
             CreateHandle(); // so that alert can Invoke onto this thread, which owns the icon
             iconCreated.Set();
             Application.Run();
@@ -77,12 +77,12 @@ public class TrayIcon : System.Windows.Forms.Form
         base.Dispose(disposing);
     }
 
-    private void notifyIcon1_DoubleClick(System.Object Sender, System.EventArgs e)
+    private void notifyIcon_DoubleClick(System.Object Sender, System.EventArgs e)
     {
         Debug.WriteLine("Double Click recieved");
     }
 
-    private void menuItem1_Click(System.Object Sender, System.EventArgs e)
+    private void menuItem_Click(System.Object Sender, System.EventArgs e)
     {
         // Close the form, which closes the application.
         notifyIcon.Visible = false;
