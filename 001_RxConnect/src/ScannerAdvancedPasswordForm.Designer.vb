@@ -22,22 +22,22 @@ Partial Class ScannerAdvancedPasswordForm
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()>
     Private Sub InitializeComponent()
-        Me.labelInternetStatus = New System.Windows.Forms.Label()
+        Me.labelTitle = New System.Windows.Forms.Label()
         Me.textboxPassword = New System.Windows.Forms.TextBox()
         Me.buttonEnter = New System.Windows.Forms.Button()
         Me.buttonCancel = New System.Windows.Forms.Button()
         Me.labelFailedPassword = New System.Windows.Forms.Label()
         Me.SuspendLayout()
         '
-        'labelInternetStatus
+        'labelTitle
         '
-        Me.labelInternetStatus.AutoSize = True
-        Me.labelInternetStatus.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.labelInternetStatus.Location = New System.Drawing.Point(39, 21)
-        Me.labelInternetStatus.Name = "labelInternetStatus"
-        Me.labelInternetStatus.Size = New System.Drawing.Size(280, 20)
-        Me.labelInternetStatus.TabIndex = 9
-        Me.labelInternetStatus.Text = "Advanced Scanner Settings Password"
+        Me.labelTitle.AutoSize = True
+        Me.labelTitle.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.labelTitle.Location = New System.Drawing.Point(39, 21)
+        Me.labelTitle.Name = "labelTitle"
+        Me.labelTitle.Size = New System.Drawing.Size(280, 20)
+        Me.labelTitle.TabIndex = 9
+        Me.labelTitle.Text = "Advanced Scanner Settings Password"
         '
         'textboxPassword
         '
@@ -84,14 +84,14 @@ Partial Class ScannerAdvancedPasswordForm
         Me.Controls.Add(Me.buttonCancel)
         Me.Controls.Add(Me.buttonEnter)
         Me.Controls.Add(Me.textboxPassword)
-        Me.Controls.Add(Me.labelInternetStatus)
+        Me.Controls.Add(Me.labelTitle)
         Me.Name = "ScannerAdvancedPasswordForm"
         Me.Text = "Advanced Scanner Settings"
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents labelInternetStatus As System.Windows.Forms.Label
+    Friend WithEvents labelTitle As System.Windows.Forms.Label
     Friend WithEvents textboxPassword As System.Windows.Forms.TextBox
     Friend WithEvents buttonEnter As System.Windows.Forms.Button
     Friend WithEvents buttonCancel As System.Windows.Forms.Button
