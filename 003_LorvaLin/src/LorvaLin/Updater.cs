@@ -41,10 +41,10 @@ namespace LorvaLin
 		private void client_ProgressChanged(object sender, DownloadProgressChangedEventArgs e)
 		{
 			LoadingForm frm = (LoadingForm)sender;
-			double bytesIn = double.Parse(e.BytesReceived.ToString());
-			double totalBytes = double.Parse(e.TotalBytesToReceive.ToString());
+			double bytesIn = e.BytesReceived;
+			double totalBytes = e.TotalBytesToReceive;
 			double percentage = bytesIn / totalBytes * 100;
-			frm.SetValue(int.Parse(Math.Truncate(percentage).ToString()));
+			frm.SetValue((int)percentage);
 		}
 
 		private void usage(string[] args)
