@@ -72,12 +72,8 @@ public class TrayIcon : System.Windows.Forms.Form
     protected override void Dispose(bool disposing)
     {
         if (disposing)
-        {
             if (components != null)
                 components.Dispose();
-            // Mono's NotifyIcon does not join the container it is given.
-            notifyIcon.Dispose();
-        }
         base.Dispose(disposing);
     }
 
